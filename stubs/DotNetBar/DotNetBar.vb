@@ -347,15 +347,23 @@ Namespace AdvTree
             Nodes = New NodeCollection(Tree.Nodes)
         End Sub
 
+        Private Spacing As Integer
+
         ''' <summary>The space between rows, added to the height of the text.</summary>
         Public Property NodeSpacing As Integer
             Get
-                Return Tree.ItemHeight - Font.Height
+                Return Spacing
             End Get
             Set(value As Integer)
+                Spacing = value
                 Tree.ItemHeight = Font.Height + value
             End Set
         End Property
+
+        Protected Overrides Sub OnFontChanged(e As EventArgs)
+            MyBase.OnFontChanged(e)
+            NodeSpacing = Spacing
+        End Sub
 
         Public Property SelectedNode As Node
             Get
@@ -405,7 +413,7 @@ Namespace AdvTree
         Private Sub Header_Paint(sender As Object, e As PaintEventArgs) Handles Header.Paint
             Dim x As Integer = 0
             For Each col In Columns.Where(Function(c) c.Visible)
-                TextRenderer.DrawText(e.Graphics, col.Text, Font, New Rectangle(x + 4, 0, col.Width.Absolute - 4, Header.Height), ForeColor, TextFormatFlags.VerticalCenter)
+                TextRenderer.DrawText(e.Graphics, col.Text, Font, New Rectangle(x + 4, 0, col.Width.Absolute - 4, Header.Height), ForeColor, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
                 x += col.Width.Absolute
                 e.Graphics.DrawLine(SystemPens.ControlDark, x - 1, 0, x - 1, Header.Height)
             Next

@@ -12,9 +12,20 @@ Public Class DetectWindowsVersion
 End Class
 
 Public Class InstanceRunning
-    ''' <summary>True when another process of this program runs.</summary>
+    ''' <summary>
+    ''' True when another process of this program runs. Mono names another process by its runtime,
+    ''' so there the .exe in its command line tells the program.
+    ''' </summary>
     Public Shared Function InstanceRunning() As Boolean
-        Return Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length > 1
+        Dim self As Process = Process.GetCurrentProcess
+        Dim program As String = Path.GetFileName(Environment.GetCommandLineArgs()(0))
+        Return Process.GetProcesses.Any(Function(p) p.Id <> self.Id AndAlso (p.ProcessName = self.ProcessName OrElse ProgramOf(p.Id) = program))
+    End Function
+
+    Private Shared Function ProgramOf(id As Integer) As String
+        Dim cmdline As String = "/proc/" & id & "/cmdline"
+        If Not File.Exists(cmdline) Then Return Nothing
+        Return Path.GetFileName(File.ReadAllText(cmdline).Split(ChrW(0)).FirstOrDefault(Function(arg) arg.EndsWith(".exe")))
     End Function
 End Class
 
