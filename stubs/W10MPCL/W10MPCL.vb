@@ -58,10 +58,13 @@ Public Class FormSetting
     ''' <summary>Gives the form and all its controls the font size chosen in the settings file.</summary>
     Public Shared Sub SetFormAllControlsFontSize(ctl As Control)
         Dim size As Single
-        If Not Single.TryParse(MyClsAccessINI.INIRead(MultiLanguage.SettingsFile, "Settings", "FontSize"), size) Then Exit Sub
+        If Single.TryParse(MyClsAccessINI.INIRead(MultiLanguage.SettingsFile, "Settings", "FontSize"), size) Then SetFontSize(ctl, size)
+    End Sub
+
+    Private Shared Sub SetFontSize(ctl As Control, size As Single)
         ctl.Font = New Font(ctl.Font.FontFamily, size)
         For Each child As Control In ctl.Controls
-            SetFormAllControlsFontSize(child)
+            SetFontSize(child, size)
         Next
     End Sub
 
@@ -81,8 +84,9 @@ Public Class DPI
     End Function
 
     Public Shared Sub SetAdvTreeColumnWidth(tree As AdvTree)
+        Dim scale As Single = GetDPIScale()
         For Each col In tree.Columns
-            col.Width.Absolute = CInt(col.Width.Absolute * GetDPIScale())
+            col.Width.Absolute = CInt(col.Width.Absolute * scale)
         Next
     End Sub
 
@@ -91,8 +95,9 @@ Public Class DPI
     End Sub
 
     Public Shared Sub SetItemPanelItemSpacing16Ico(panel As ItemPanel)
+        Dim spacing As New Padding(CInt(3 * GetDPIScale()))
         For Each item In panel.Items
-            item.Ctl.Margin = New Padding(CInt(3 * GetDPIScale()))
+            item.Ctl.Margin = spacing
         Next
     End Sub
 End Class
