@@ -320,9 +320,9 @@ Public Class frmMain
     End Sub
 
     Private Sub AdvTree1_AfterCellEditComplete(sender As Object, e As CellEditEventArgs) Handles AdvTree1.AfterCellEditComplete
+        Dim nd As Node = e.Cell.Parent
+        Dim fichier1 As String = nd.Cells(1).Text
         Try
-            Dim nd As Node = e.Cell.Parent
-            Dim fichier1 As String = nd.Cells(1).Text
             If nd.Tag = "File" Then
                 Dim strDirectory As String = System.IO.Path.GetDirectoryName(fichier1)
                 Dim strExtension As String = System.IO.Path.GetExtension(fichier1)
@@ -336,9 +336,21 @@ Public Class frmMain
                 Dim fichier2 As String = System.IO.Path.GetDirectoryName(fichier1) & "\" & nd.Text
                 My.Computer.FileSystem.RenameDirectory(fichier1, nd.Text)
                 nd.Cells(1).Text = fichier2
+                ' The nodes below keep their full paths under the folder's new path.
+                UpdateChildPaths(nd.Nodes, fichier1, fichier2)
             End If
         Catch ex As Exception
+            ' The rename failed: the node gets back the name the file or folder still has.
+            e.Cell.Text = If(nd.Tag = "File", W10MPCL.Shortcut.GetShortcutDisplayName(fichier1, False), FileDirectoryInfo.GetFileFolderDisplayName(fichier1))
+            MessageBox.Show(ex.Message)
         End Try
+    End Sub
+
+    Private Sub UpdateChildPaths(objNC As NodeCollection, OldPath As String, NewPath As String)
+        For Each fl As Node In objNC
+            fl.Cells(1).Text = NewPath & fl.Cells(1).Text.Substring(OldPath.Length)
+            UpdateChildPaths(fl.Nodes, OldPath, NewPath)
+        Next
     End Sub
 
     Private Sub AdvTree1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles AdvTree1.SelectedIndexChanged

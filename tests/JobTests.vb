@@ -171,6 +171,14 @@ Public Class JobTests
         Edit(tools, "Utils")
         Assert.True(Directory.Exists(Path.Combine(AU, "Utils")))
         Assert.True(Directory.Exists(tools.Cells(1).Text))
+        Assert.True(File.Exists(Find("Broken").Cells(1).Text))
+
+        ' A name that is taken: the shortcut stays, the node gets its name back and the error shows.
+        Pick("Better")
+        Main.biRename.PerformClick()
+        Assert.NotNull(Answer("OK", Sub() Edit(good, "NoTarget")))
+        Assert.Equal("Better", good.Text)
+        Assert.True(File.Exists(good.Cells(1).Text))
     End Sub
 
     <Fact>

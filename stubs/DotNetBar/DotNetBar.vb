@@ -292,6 +292,8 @@ Namespace AdvTree
         ''' <summary>Starts editing the name in place; the tree raises AfterCellEditComplete.</summary>
         Public Sub BeginEdit()
             TreeNode.TreeView.LabelEdit = True
+            ' The editor starts from the name cell, which a handler may have set back.
+            TreeNode.Text = Text
             TreeNode.BeginEdit()
         End Sub
     End Class
