@@ -14,11 +14,11 @@ Public Class frmMain
     Dim CUStartMenuPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Microsoft\Windows\Start Menu"
     Dim AUStartMenuPath As String = Environment.ExpandEnvironmentVariables("%ProgramData%") & "\Microsoft\Windows\Start Menu"
     Dim ESNodeUnavailable As New ElementStyle
-    Dim str1 As String = "可用性错误(Path unavailable)"
-    Dim str2 As String = "确定要删除该快捷方式？"
-    Dim str3 As String = "可用项目(Available items):"
-    Dim str4 As String = "所有用户(All Users)"
-    Dim str5 As String = "当前用户(Current User)"
+    Dim strPathUnavailable As String = "可用性错误(Path unavailable)"
+    Dim strConfirmRemove As String = "确定要删除该快捷方式？"
+    Dim strAvailableItems As String = "可用项目(Available items):"
+    Dim strAllUsers As String = "所有用户(All Users)"
+    Dim strCurrentUser As String = "当前用户(Current User)"
 
     ''' <summary>
     ''' The splash form is shown and pumped first so it paints before the slow Start menu scan
@@ -66,11 +66,11 @@ Public Class frmMain
         ctxGradeMenu.ContextMenuFromItemPanelForAdvTreeNode()
 
         '获取所有开始菜单项
-        Call GetAllItems(AUStartMenuPath, AdvTree1.Nodes, True, str4)
-        Call GetAllItems(CUStartMenuPath, AdvTree1.Nodes, True, str5)
+        Call GetAllItems(AUStartMenuPath, AdvTree1.Nodes, True, strAllUsers)
+        Call GetAllItems(CUStartMenuPath, AdvTree1.Nodes, True, strCurrentUser)
 
         ' Only shortcut nodes are counted, not folders.
-        liStatus.Text = str3 & " " & GetItemCounts(AdvTree1.Nodes)
+        liStatus.Text = strAvailableItems & " " & GetItemCounts(AdvTree1.Nodes)
 
         '选择模式
         If IsSelectMode Then
@@ -109,11 +109,11 @@ Public Class frmMain
 
             W10MPCL.MultiLanguage.ComponentUpdateLangText(cbiExpandAll, 917) '全部展开(Expand all)
 
-            W10MPCL.MultiLanguage.StringUpdateLangText(str1, 94) '可用性错误(Path unavailable)
-            W10MPCL.MultiLanguage.StringUpdateLangText(str2, 944) '确定要删除该快捷方式?
-            W10MPCL.MultiLanguage.StringUpdateLangText(str3, 24) '可用项目(Available items):
-            W10MPCL.MultiLanguage.StringUpdateLangText(str4, 112) '所有用户(All Users)
-            W10MPCL.MultiLanguage.StringUpdateLangText(str5, 111) '当前用户(Current User)
+            W10MPCL.MultiLanguage.StringUpdateLangText(strPathUnavailable, 94) '可用性错误(Path unavailable)
+            W10MPCL.MultiLanguage.StringUpdateLangText(strConfirmRemove, 944) '确定要删除该快捷方式?
+            W10MPCL.MultiLanguage.StringUpdateLangText(strAvailableItems, 24) '可用项目(Available items):
+            W10MPCL.MultiLanguage.StringUpdateLangText(strAllUsers, 112) '所有用户(All Users)
+            W10MPCL.MultiLanguage.StringUpdateLangText(strCurrentUser, 111) '当前用户(Current User)
 
         End If
     End Sub
@@ -213,7 +213,7 @@ Public Class frmMain
                             ' flagged, since there is no local path to test.
                             If objEx.ToLower <> ".appref-ms" AndAlso lnkpath <> "" AndAlso Not IsShortCutDirectoryExist Then
                                 '可用性
-                                objNode.Cells.Add(New Cell(str1))
+                                objNode.Cells.Add(New Cell(strPathUnavailable))
                                 objNode.Style = ESNodeUnavailable
                             Else
                                 '可用性
@@ -246,7 +246,7 @@ Public Class frmMain
                     ' An empty Startup folder is expected and is not flagged.
                     If Path.GetFileName(fl.Cells(1).Text) <> "Startup" Then
                         '可用性
-                        fl.Cells(5).Text = str1
+                        fl.Cells(5).Text = strPathUnavailable
                         fl.Style = ESNodeUnavailable
                     End If
                 Else
@@ -276,7 +276,7 @@ Public Class frmMain
     End Sub
 
     Private Sub biRemove_Click(sender As Object, e As EventArgs) Handles biRemove.Click
-        If MessageBox.Show(str2 & " ", AppTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
+        If MessageBox.Show(strConfirmRemove & " ", AppTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
             Try
                 Dim strPath As String = AdvTree1.SelectedNode.Cells(1).Text
                 Dim iResult As Short = FileOperate.ShellDirectDelete(strPath, False)
@@ -286,7 +286,7 @@ Public Class frmMain
                 If iResult = 0 Then AdvTree1.SelectedNode.Remove()
             Catch ex As Exception
             End Try
-            liStatus.Text = str3 & " " & GetItemCounts(AdvTree1.Nodes)
+            liStatus.Text = strAvailableItems & " " & GetItemCounts(AdvTree1.Nodes)
         End If
         ButtonStatus()
     End Sub
@@ -394,7 +394,7 @@ Public Class frmMain
 
             If AdvTree1.SelectedNode.Tag = "File" Then
                 ' A shortcut marked unavailable cannot be launched.
-                If AdvTree1.SelectedNode.Cells(5).Text <> str1 Then
+                If AdvTree1.SelectedNode.Cells(5).Text <> strPathUnavailable Then
                     biLaunch.Enabled = True
                 Else
                     biLaunch.Enabled = False
