@@ -62,8 +62,8 @@ Public Class frmMain
         '动态添加菜单
         Dim biArray As ButtonItem() = {biRemove, biRename, biLaunch}
 
-        Dim ctxGradeMenu As New W10MPCL.CreateDevContextMenu(AdvTree1, ipStartMenu, Nothing, biArray)
-        ctxGradeMenu.ContextMenuFromItemPanelForAdvTreeNode()
+        Dim ctxMenu As New W10MPCL.CreateDevContextMenu(AdvTree1, ipStartMenu, Nothing, biArray)
+        ctxMenu.ContextMenuFromItemPanelForAdvTreeNode()
 
         '获取所有开始菜单项
         Call GetAllItems(AUStartMenuPath, AdvTree1.Nodes, True, strAllUsers)
@@ -199,19 +199,19 @@ Public Class frmMain
                             '用户
                             objNode.Cells.Add(New Cell(UserType))
 
-                            Dim IsShortCutDirectoryExist As Boolean
+                            Dim IsTargetExist As Boolean
 
                             ' The target is checked as a folder or as a file depending on how
                             ' IsFolderNoFile classifies the path.
                             If FileDirectoryInfo.IsFolderNoFile(lnkpath) Then
-                                IsShortCutDirectoryExist = Directory.Exists(lnkpath)
+                                IsTargetExist = Directory.Exists(lnkpath)
                             Else
-                                IsShortCutDirectoryExist = File.Exists(lnkpath)
+                                IsTargetExist = File.Exists(lnkpath)
                             End If
 
                             ' .appref-ms entries and shortcuts with an empty target are never
                             ' flagged, since there is no local path to test.
-                            If objEx.ToLower <> ".appref-ms" AndAlso lnkpath <> "" AndAlso Not IsShortCutDirectoryExist Then
+                            If objEx.ToLower <> ".appref-ms" AndAlso lnkpath <> "" AndAlso Not IsTargetExist Then
                                 '可用性
                                 objNode.Cells.Add(New Cell(strPathUnavailable))
                                 objNode.Style = ESNodeUnavailable
@@ -303,9 +303,9 @@ Public Class frmMain
 
     Private Sub biLaunch_Click(sender As Object, e As EventArgs) Handles biLaunch.Click
         Try
-            Dim proOpenStartmenu As New Process
-            proOpenStartmenu.StartInfo.FileName = AdvTree1.SelectedNode.Cells(1).Text
-            proOpenStartmenu.Start()
+            Dim proLaunch As New Process
+            proLaunch.StartInfo.FileName = AdvTree1.SelectedNode.Cells(1).Text
+            proLaunch.Start()
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
@@ -321,27 +321,27 @@ Public Class frmMain
 
     Private Sub AdvTree1_AfterCellEditComplete(sender As Object, e As CellEditEventArgs) Handles AdvTree1.AfterCellEditComplete
         Dim nd As Node = e.Cell.Parent
-        Dim fichier1 As String = nd.Cells(1).Text
+        Dim strOldPath As String = nd.Cells(1).Text
         Try
             If nd.Tag = "File" Then
-                Dim strDirectory As String = System.IO.Path.GetDirectoryName(fichier1)
-                Dim strExtension As String = System.IO.Path.GetExtension(fichier1)
+                Dim strDirectory As String = System.IO.Path.GetDirectoryName(strOldPath)
+                Dim strExtension As String = System.IO.Path.GetExtension(strOldPath)
                 ' The original extension is kept, so editing "Old.lnk" to "New" gives "New.lnk" in
                 ' the same folder.
-                Dim fichier2 As String = strDirectory & "\" & nd.Text & strExtension
-                My.Computer.FileSystem.RenameFile(fichier1, nd.Text & strExtension)
+                Dim strNewPath As String = strDirectory & "\" & nd.Text & strExtension
+                My.Computer.FileSystem.RenameFile(strOldPath, nd.Text & strExtension)
                 ' The stored path is updated so later delete, launch and rename use the new name.
-                nd.Cells(1).Text = fichier2
+                nd.Cells(1).Text = strNewPath
             Else
-                Dim fichier2 As String = System.IO.Path.GetDirectoryName(fichier1) & "\" & nd.Text
-                My.Computer.FileSystem.RenameDirectory(fichier1, nd.Text)
-                nd.Cells(1).Text = fichier2
+                Dim strNewPath As String = System.IO.Path.GetDirectoryName(strOldPath) & "\" & nd.Text
+                My.Computer.FileSystem.RenameDirectory(strOldPath, nd.Text)
+                nd.Cells(1).Text = strNewPath
                 ' The nodes below keep their full paths under the folder's new path.
-                UpdateChildPaths(nd.Nodes, fichier1, fichier2)
+                UpdateChildPaths(nd.Nodes, strOldPath, strNewPath)
             End If
         Catch ex As Exception
             ' The rename failed: the node gets back the name the file or folder still has.
-            e.Cell.Text = If(nd.Tag = "File", W10MPCL.Shortcut.GetShortcutDisplayName(fichier1, False), FileDirectoryInfo.GetFileFolderDisplayName(fichier1))
+            e.Cell.Text = If(nd.Tag = "File", W10MPCL.Shortcut.GetShortcutDisplayName(strOldPath, False), FileDirectoryInfo.GetFileFolderDisplayName(strOldPath))
             MessageBox.Show(ex.Message)
         End Try
     End Sub
