@@ -155,9 +155,9 @@ Public Class frmMain
                         objNode = New Node(FileDirectoryInfo.GetFileFolderDisplayName(objFile.FullName))
                         '完整路径
                         objNode.Cells.Add(New Cell(objFile.FullName))
-                        'shortcut path
+                        'target path
                         objNode.Cells.Add(New Cell(""))
-                        'targetpath
+                        'arguments
                         objNode.Cells.Add(New Cell(""))
                         '用户
                         objNode.Cells.Add(New Cell(UserType))
@@ -192,9 +192,9 @@ Public Class frmMain
 
                             '完整路径
                             objNode.Cells.Add(New Cell(objFile.FullName))
-                            'shortcut path
+                            'target path
                             objNode.Cells.Add(New Cell(lnkpath))
-                            'targetpath
+                            'arguments
                             objNode.Cells.Add(New Cell(lnkargu))
                             '用户
                             objNode.Cells.Add(New Cell(UserType))
