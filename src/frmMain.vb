@@ -119,8 +119,6 @@ Public Class frmMain
     End Sub
 
     Private Sub SetDPIScale()
-        Dim myScaleFactor As Single = DPI.GetDPIScale()
-
         Dim menuItemDefaultSize As Integer = 16
 
         biRename.Image = MyClsIcon.GetImageFromMyDLLByDPI(MyClsIcon.MyProjectIconIndex.EditFolderDPMIconInex, menuItemDefaultSize)
@@ -151,8 +149,7 @@ Public Class frmMain
             For Each objFile As FileSystemInfo In objFiles
                 If TypeOf objFile Is DirectoryInfo Then
                     If Recursion = True Then
-                        Dim objNode As Node = Nothing
-                        objNode = New Node(FileDirectoryInfo.GetFileFolderDisplayName(objFile.FullName))
+                        Dim objNode As Node = New Node(FileDirectoryInfo.GetFileFolderDisplayName(objFile.FullName))
                         '完整路径
                         objNode.Cells.Add(New Cell(objFile.FullName))
                         'target path
