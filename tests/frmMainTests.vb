@@ -6,11 +6,11 @@ Imports W10MPCL
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The jobs of shared/JOBS.md, each through frmMain as the program shows it, on Start menus made
+''' The program's jobs, each through frmMain as the program shows it, on Start menus made
 ''' in a temporary folder. No test closes frmMain or clicks a shortcut in selection mode: the
 ''' code's End would end the test run.
 ''' </summary>
-Public Class JobTests
+Public Class frmMainTests
     Implements IDisposable
 
     Private Const Unavailable As String = "可用性错误(Path unavailable)"
@@ -25,7 +25,7 @@ Public Class JobTests
         Environment.SetEnvironmentVariable("Temp", Root)
         RegisterPWDOK.Registered = True
         IsSelectMode = False
-        Lnk(Path.Combine(AU, "Good.lnk"), GetType(JobTests).Assembly.Location, "-x ""a b""")
+        Lnk(Path.Combine(AU, "Good.lnk"), GetType(frmMainTests).Assembly.Location, "-x ""a b""")
         Lnk(Path.Combine(AU, "Tools", "Broken.lnk"), Path.Combine(Root, "gone.exe"), "")
         Lnk(Path.Combine(AU, "NoTarget.lnk"), Nothing, "")
         Lnk(Path.Combine(CU, "Mine.lnk"), Root, "")
@@ -120,7 +120,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job1_Start_titles_fills_counts_and_closes_the_splash()
+    Public Sub Start_titles_fills_counts_and_closes_the_splash()
         Shown()
         Dim v As Version = GetType(frmMain).Assembly.GetName.Version
         Assert.Equal(AppTitle & " V" & v.Major & "." & v.Minor, Main.Text)
@@ -130,7 +130,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job2_List_all_users_then_current_user_with_path_target_arguments_and_flags()
+    Public Sub List_all_users_then_current_user_with_path_target_arguments_and_flags()
         Shown()
         Dim users As New List(Of String)
         For Each top In Main.AdvTree1.Nodes
@@ -138,7 +138,7 @@ Public Class JobTests
         Next
         Assert.Equal({"所有用户(All Users)", "当前用户(Current User)"}, users)
         Dim good As Node = Find("Good")
-        Assert.Equal({Path.Combine(AU, "Good.lnk"), GetType(JobTests).Assembly.Location, "-x ""a b""", "所有用户(All Users)", ""}, good.Cells.Skip(1).Select(Function(c) c.Text))
+        Assert.Equal({Path.Combine(AU, "Good.lnk"), GetType(frmMainTests).Assembly.Location, "-x ""a b""", "所有用户(All Users)", ""}, good.Cells.Skip(1).Select(Function(c) c.Text))
         Assert.Equal("File", good.Tag)
         Assert.Equal("Folder", Find("Tools").Tag)
         Assert.Null(Find("Note"))
@@ -157,7 +157,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job3_Rename_keeps_the_extension_and_the_node_keeps_the_new_path()
+    Public Sub Rename_keeps_the_extension_and_the_node_keeps_the_new_path()
         Shown()
         Dim good As Node = Pick("Good")
         Main.biRename.PerformClick()
@@ -182,7 +182,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_Remove_deletes_the_shortcut_or_folder_and_recounts()
+    Public Sub Remove_deletes_the_shortcut_or_folder_and_recounts()
         Shown()
         Pick("Good")
         Assert.Equal("确定要删除该快捷方式？ ", Answer("Yes", AddressOf Main.biRemove.PerformClick))
@@ -208,7 +208,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_Launch_hands_the_shortcut_path_to_the_shell()
+    Public Sub Launch_hands_the_shortcut_path_to_the_shell()
         Shown()
         ' Mono's shell runs an executable file itself: the shortcut becomes a script that says its path.
         Dim good As String = Path.Combine(AU, "Good.lnk")
@@ -225,7 +225,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_Open_folder_location_hands_the_folder_to_the_shell()
+    Public Sub Open_folder_location_hands_the_folder_to_the_shell()
         Shown()
         Pick("Tools")
         ' No program opens a folder under Mono: the shell's refusal comes back in a message box.
@@ -233,7 +233,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_Expand_all_expands_and_collapses_the_whole_tree()
+    Public Sub Expand_all_expands_and_collapses_the_whole_tree()
         Shown()
         Main.cbiExpandAll.Checked = True
         Assert.True(Find("Programs").TreeNode.IsExpanded AndAlso Find("Tools").TreeNode.IsExpanded)
@@ -242,7 +242,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job8_Context_menu_selects_the_node_and_offers_the_buttons_jobs()
+    Public Sub Context_menu_selects_the_node_and_offers_the_buttons_jobs()
         Shown()
         Main.cbiExpandAll.Checked = True
         Dim broken As Node = Find("Broken")
@@ -258,7 +258,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job9_Button_states_follow_the_selection()
+    Public Sub Button_states_follow_the_selection()
         Shown()
         Assert.Equal("0000", States())
         Pick("Tools")
@@ -274,7 +274,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job10_Selection_mode_expands_all_turns_actions_off_and_ignores_folders()
+    Public Sub Selection_mode_expands_all_turns_actions_off_and_ignores_folders()
         IsSelectMode = True
         Shown()
         Assert.True(Find("Tools").TreeNode.IsExpanded)
@@ -287,7 +287,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job11_Language_English_replaces_the_built_in_texts()
+    Public Sub Language_English_replaces_the_built_in_texts()
         File.WriteAllText(MultiLanguage.SettingsFile, "[Settings]" & vbLf & "Language=English")
         Try
             Shown()
